@@ -1,0 +1,16 @@
+''' <summary>
+''' Button whose text is the description IndiceDescrizione in the user's language; its width is the
+''' standard width times Fattore.
+''' </summary>
+Public Class MyButton
+    Inherits Button
+    Implements IMyObj
+
+    Public Property PosizioneRiga As Integer Implements IMyObj.PosizioneRiga
+    Public Property PosizioneColonna As Integer Implements IMyObj.PosizioneColonna
+    Public Property IndiceDescrizione As Integer
+
+    Public Sub New(Fattore As Double)
+        Size = New Size(MyObjDefinition.WidthStd.Button * Fattore, MyObjDefinition.HeightStd.Oggetto)
+    End Sub
+End Class

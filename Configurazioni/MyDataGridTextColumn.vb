@@ -1,0 +1,13 @@
+''' <summary>
+''' Text grid column, shown in its Split with its Width when Visibile, hidden in the other splits;
+''' its caption is the description IndiceDescrizione in the user's language.
+''' </summary>
+Public Class MyDataGridTextColumn
+    Inherits C1DataColumn
+
+    Public Property IndiceDescrizione As Integer
+    Public Property Width As Integer
+    Public Property Split As Integer
+    Public Property Visibile As Boolean = True
+    Public Property Locked As Boolean
+End Class
