@@ -4,7 +4,7 @@
 Public Class MyToolBar
     Inherits ToolBar
 
-    Public ReadOnly Property ToolTip As New Label With {.Width = 250, .TextAlign = ContentAlignment.MiddleRight}
+    Public ReadOnly Property ToolTip As New Label With {.Width = 250, .TextAlign = ContentAlignment.MiddleLeft}
 
     Public Sub New()
         ShowToolTips = False
