@@ -654,11 +654,12 @@ Public Class TotaliGiornalieri
             Next
         Else
             ' The chosen schedule code is also passed to GestioneOre.Load. Unless it is -99,
-            ' records of another schedule, or with Commessa <= 0, are skipped.
+            ' records of another schedule, or with Commessa <= 0, are skipped. With the split by job
+            ' on, records with Commessa <= 0 are skipped under -99 too: they have no job column.
             CodOrario = DirectCast(cmbCommesseOrari.SelectedValue, Integer)
             Dim Ore_List = GestioneOre.Load(New DateTime(intAnno, intMese, 1, New System.Globalization.GregorianCalendar), New DateTime(intAnno, intMese, System.DateTime.DaysInMonth(intAnno, intMese), New System.Globalization.GregorianCalendar), True, 0, CodOrario)
             For Each ora As OraClass In Ore_List
-                If CodOrario <> -99 AndAlso (ora.CodiceOrario <> CodOrario OrElse ora.Commessa <= 0) Then Continue For
+                If (CodOrario <> -99 AndAlso (ora.CodiceOrario <> CodOrario OrElse ora.Commessa <= 0)) OrElse (chkSuddividiPerTipoOrarioCommessa.Checked AndAlso ora.Commessa <= 0) Then Continue For
 
                 With dtv
                     .RowFilter = $"DipendenteCodice = {ora.Dipendente}"

@@ -41,4 +41,16 @@ Public Class TotaliGiornalieriTest
             Assert.False(Vista.Columns.Contains("G-28-10"))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Orari_SplitsEveryScheduleByJob_LeavingOutTheRecordOfNoJob()
+        Using Modulo As Form = TotaliGiornalieri("ORARI", -99, True)
+            Dim Vista As DataGridView = Griglia(Modulo)
+            Assert.Equal({"Bianchi Anna", "Rossi Mario", "Totale"}, Colonna(Vista, "DipendenteDescrizione"))
+            ' Every schedule counts, Straordinario on the 28th too; the Ferie day of no job has no job column.
+            Assert.Equal({"", "1.5", "1.5"}, Colonna(Vista, "G-28-10"))
+            Assert.Equal({6.67, 10.08, 16.75}, Colonna(Vista, "Totali").Select(Function(v) Math.Round(Double.Parse(v, CultureInfo.InvariantCulture), 2)))
+            Assert.False(Vista.Columns.Contains("G-4-0"))
+        End Using
+    End Sub
 End Class
