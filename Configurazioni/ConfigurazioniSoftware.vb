@@ -130,7 +130,8 @@ Public Class ConfigurazioniSoftware
 
     ''' <summary>
     ''' Shows each column of the grid in its Split, with its caption, Width and Locked, when Visibile,
-    ''' and hides it in the other splits; the grid is as wide as its shown columns and MaxRow rows high.
+    ''' and hides it in the other splits; the grid is as wide as its shown columns, but no wider than a
+    ''' report grid, 93 % of the screen width (past that its columns scroll), and MaxRow rows high.
     ''' </summary>
     Private Sub DisponiGriglia(Griglia As MyDataGrid)
         Dim Larghezza As Integer = SystemInformation.VerticalScrollBarWidth + 2
@@ -150,7 +151,7 @@ Public Class ConfigurazioniSoftware
                 End With
             Next
         Next
-        Griglia.Width = Larghezza
+        Griglia.Width = Math.Min(Larghezza, CInt(My.Computer.Screen.Bounds.Width * 0.93))
         Griglia.Height = MyObjDefinition.HeightStd.GridCaption * 3 + Griglia.MaxRow * MyObjDefinition.HeightStd.GridRiga
     End Sub
 

@@ -64,4 +64,15 @@ Public Class ConfigurazioniTest
             Assert.True(Griglia.Width >= 120)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ConfigurazioneStandardOggetti_KeepsAGridWiderThanTheScreenWithin93PercentOfIt()
+        Using Modulo As New MyForm
+            Dim Griglia As New MyDataGrid With {.PosizioneRiga = 1, .PosizioneColonna = 1}
+            Griglia.Columns.Add(New MyDataGridTextColumn With {.DataField = "Nome", .Width = Screen.PrimaryScreen.Bounds.Width})
+            Modulo.Controls.Add(Griglia)
+            Configurazione().ConfigurazioneStandardOggetti(Modulo, Nothing)
+            Assert.True(Griglia.Width <= Screen.PrimaryScreen.Bounds.Width * 0.93)
+        End Using
+    End Sub
 End Class
