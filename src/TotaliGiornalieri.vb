@@ -412,6 +412,7 @@ Public Class TotaliGiornalieri
             For Each orario As OrarioConfigurazioneClass In myList
                 If Not Orari_Colore.ContainsKey(orario.Codice) Then Orari_Colore.Add(orario.Codice, $"{orario.ColoreTesto}|{orario.ColoreSfondo}")
             Next
+            dtStatistiche.Dispose()
             dtStatistiche = New DataTable
             ' A fresh grid has one split, so a horizontal split is inserted. Split 0 holds the
             ' employee columns and is sized exactly (its size is set later from the name column).
@@ -478,6 +479,7 @@ Public Class TotaliGiornalieri
                 gridStatistiche.Splits(0).ColumnCaptionHeight = MyObjDefinition.HeightStd.GridCaption
                 gridStatistiche.Splits(0).CaptionHeight = MyObjDefinition.HeightStd.GridCaption
             End If
+            dtStatistiche.Dispose()
             dtStatistiche = New DataTable
             If gridStatistiche.Splits.Count = 1 Then
                 gridStatistiche.InsertHorizontalSplit(1)
@@ -547,7 +549,9 @@ Public Class TotaliGiornalieri
         Dim W_grid = gridStatistiche.Width
 
         ' A new instance means no columns or splits carry over from the previous run. The old grid
-        ' is only hidden and unbound, and the new one takes its bounds.
+        ' is hidden, unbound and disposed (which takes it out of Controls), and the new one takes
+        ' its bounds.
+        gridStatistiche.Dispose()
         gridStatistiche = New MyDataGrid
         With gridStatistiche
             .Top = PosY
@@ -559,8 +563,13 @@ Public Class TotaliGiornalieri
             .Visible = False
         End With
         Me.Controls.Add(gridStatistiche)
-        ' The year comes from the combo text, so a non-numeric entry makes Integer.Parse throw.
-        Dim intAnno As Integer = Integer.Parse(cmbAnno.Text)
+        ' The year comes from the combo text; one that is not a year from 1 on leaves the grid
+        ' hidden, as with nothing selected.
+        Dim intAnno As Integer
+        If Not Integer.TryParse(cmbAnno.Text, intAnno) OrElse intAnno < 1 Then
+            Me.Cursor = Cursors.Default
+            Exit Sub
+        End If
         Dim intMese As Integer = cmbMese.SelectedIndex + 1
         DefinizioneGrid()
         ' With nothing selected, the columns are defined but no rows are added, and the grid stays

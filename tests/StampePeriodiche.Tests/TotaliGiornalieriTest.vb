@@ -14,6 +14,11 @@ Public Class TotaliGiornalieriTest
             ' A day without records is hidden, and so is the employee code.
             Assert.False(Vista.Columns.Contains("G-2--1"))
             Assert.False(Vista.Columns.Contains("DipendenteCodice"))
+            ' A year that is not a number shows nothing and gives the cursor back.
+            Trova(Of MyComboBox)(Modulo)(1).Text = "abc"
+            Clicca(Modulo, "Visualizza")
+            Assert.False(Trova(Of MyDataGrid)(Modulo).Any(Function(g) g.Visible))
+            Assert.Equal(Cursors.Default, Modulo.Cursor)
         End Using
     End Sub
 
