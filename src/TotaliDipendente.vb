@@ -809,7 +809,7 @@ Public Class TotaliDipendente
                                     ' The Ore cell carries whole hours out of the minutes, and the
                                     ' Minuti cell keeps the rest. Example: 7 h and 135 min give
                                     ' Ore 7 + 2 = 9 and Minuti 135 − 120 = 15.
-                                    rw.Item("Ore_" & I.ToString.Trim) = New Decimal(TotaliCommessa(Chiave).Ore) + Decimal.Truncate(New Decimal(TotaliCommessa(Chiave).Minuti / 60))
+                                    rw.Item("Ore_" & I.ToString.Trim) = TotaliCommessa(Chiave).Ore + Decimal.Truncate(TotaliCommessa(Chiave).Minuti / 60)
                                     If rw.Item("@Totale1") Is DBNull.Value Then
                                         rw.Item("@Totale1") = 0
                                     End If
@@ -817,7 +817,7 @@ Public Class TotaliDipendente
                                     ' carried values. The carry is done once in the pass below, so
                                     ' minutes are never counted twice.
                                     rw.Item("@Totale1") = DirectCast(rw.Item("@Totale1"), Double) + TotaliCommessa(Chiave).Ore
-                                    rw.Item("Minuti_" & I.ToString.Trim) = New Decimal(TotaliCommessa(Chiave).Minuti) - (Decimal.Truncate(New Decimal(TotaliCommessa(Chiave).Minuti / 60)) * 60)
+                                    rw.Item("Minuti_" & I.ToString.Trim) = TotaliCommessa(Chiave).Minuti - (Decimal.Truncate(TotaliCommessa(Chiave).Minuti / 60) * 60)
                                     If rw.Item("@Totale2") Is DBNull.Value Then
                                         rw.Item("@Totale2") = 0
                                     End If
@@ -834,8 +834,8 @@ Public Class TotaliDipendente
                 For Each rw In dtTotali.Rows
                     If rw.Item("@Totale2") IsNot DBNull.Value Then
                         With rw
-                            .Item("@Totale1") = DirectCast(.Item("@Totale1"), Double) + Decimal.Truncate(New Decimal(DirectCast(.Item("@Totale2"), Double) / 60))
-                            .Item("@Totale2") = DirectCast(.Item("@Totale2"), Double) - (Decimal.Truncate(New Decimal(DirectCast(.Item("@Totale2"), Double) / 60)) * 60)
+                            .Item("@Totale1") = DirectCast(.Item("@Totale1"), Double) + Decimal.Truncate(DirectCast(.Item("@Totale2"), Double) / 60)
+                            .Item("@Totale2") = DirectCast(.Item("@Totale2"), Double) - (Decimal.Truncate(DirectCast(.Item("@Totale2"), Double) / 60) * 60)
                         End With
                     End If
                 Next
@@ -887,8 +887,8 @@ Public Class TotaliDipendente
                                     ' Hours and minutes are checked before days in this mode. A
                                     ' schedule with both fills only its hours and minutes columns.
                                     If TotaliCommessaDipendente(Chiave).Ore > 0 OrElse TotaliCommessaDipendente(Chiave).Minuti > 0 Then
-                                        rw.Item("Ore_" & I.ToString.Trim) = New Decimal(TotaliCommessaDipendente(Chiave).Ore) + Decimal.Truncate(New Decimal(TotaliCommessaDipendente(Chiave).Minuti / 60))
-                                        rw.Item("Minuti_" & I.ToString.Trim) = New Decimal(TotaliCommessaDipendente(Chiave).Minuti) - (Decimal.Truncate(New Decimal(TotaliCommessaDipendente(Chiave).Minuti / 60)) * 60)
+                                        rw.Item("Ore_" & I.ToString.Trim) = TotaliCommessaDipendente(Chiave).Ore + Decimal.Truncate(TotaliCommessaDipendente(Chiave).Minuti / 60)
+                                        rw.Item("Minuti_" & I.ToString.Trim) = TotaliCommessaDipendente(Chiave).Minuti - (Decimal.Truncate(TotaliCommessaDipendente(Chiave).Minuti / 60) * 60)
                                         If Not lstOrariVisualizzare.Contains(I) Then lstOrariVisualizzare.Add(I)
                                         If rw.Item("@Totale1") Is DBNull.Value Then
                                             rw.Item("@Totale1") = 0
@@ -915,8 +915,8 @@ Public Class TotaliDipendente
                 For Each rw In dtTotali.Rows
                     If rw.Item("@Totale2") IsNot DBNull.Value Then
                         With rw
-                            .Item("@Totale1") = DirectCast(.Item("@Totale1"), Double) + Decimal.Truncate(New Decimal(DirectCast(.Item("@Totale2"), Double) / 60))
-                            .Item("@Totale2") = DirectCast(.Item("@Totale2"), Double) - (Decimal.Truncate(New Decimal(DirectCast(.Item("@Totale2"), Double) / 60)) * 60)
+                            .Item("@Totale1") = DirectCast(.Item("@Totale1"), Double) + Decimal.Truncate(DirectCast(.Item("@Totale2"), Double) / 60)
+                            .Item("@Totale2") = DirectCast(.Item("@Totale2"), Double) - (Decimal.Truncate(DirectCast(.Item("@Totale2"), Double) / 60) * 60)
                         End With
                     End If
                 Next
@@ -955,8 +955,8 @@ Public Class TotaliDipendente
                                 ' DipendenteCommessa. The same carry rule splits the values into
                                 ' the Ore and Minuti cells.
                                 If TotaliDipendente(Chiave).Ore > 0 OrElse TotaliDipendente(Chiave).Minuti > 0 Then
-                                    rw.Item("Ore_" & I.ToString.Trim) = New Decimal(TotaliDipendente(Chiave).Ore) + Decimal.Truncate(New Decimal(TotaliDipendente(Chiave).Minuti / 60))
-                                    rw.Item("Minuti_" & I.ToString.Trim) = New Decimal(TotaliDipendente(Chiave).Minuti) - (Decimal.Truncate(New Decimal(TotaliDipendente(Chiave).Minuti / 60)) * 60)
+                                    rw.Item("Ore_" & I.ToString.Trim) = TotaliDipendente(Chiave).Ore + Decimal.Truncate(TotaliDipendente(Chiave).Minuti / 60)
+                                    rw.Item("Minuti_" & I.ToString.Trim) = TotaliDipendente(Chiave).Minuti - (Decimal.Truncate(TotaliDipendente(Chiave).Minuti / 60) * 60)
                                     If Not lstOrariVisualizzare.Contains(I) Then lstOrariVisualizzare.Add(I)
                                     If rw.Item("@Totale1") Is DBNull.Value Then
                                         rw.Item("@Totale1") = 0
@@ -982,8 +982,8 @@ Public Class TotaliDipendente
                 For Each rw In dtTotali.Rows
                     If rw.Item("@Totale2") IsNot DBNull.Value Then
                         With rw
-                            .Item("@Totale1") = DirectCast(.Item("@Totale1"), Double) + Decimal.Truncate(New Decimal(DirectCast(.Item("@Totale2"), Double) / 60))
-                            .Item("@Totale2") = DirectCast(.Item("@Totale2"), Double) - (Decimal.Truncate(New Decimal(DirectCast(.Item("@Totale2"), Double) / 60)) * 60)
+                            .Item("@Totale1") = DirectCast(.Item("@Totale1"), Double) + Decimal.Truncate(DirectCast(.Item("@Totale2"), Double) / 60)
+                            .Item("@Totale2") = DirectCast(.Item("@Totale2"), Double) - (Decimal.Truncate(DirectCast(.Item("@Totale2"), Double) / 60) * 60)
                         End With
                     End If
                 Next
@@ -1031,7 +1031,7 @@ Public Class TotaliDipendente
                                 End If
                                 ' Revenue is handled the same way into @Totale2. A schedule
                                 ' becomes visible if either its cost or its revenue is positive.
-                                If Totali(Orario_Codice(I).ToString).Ricavo > 0 Then
+                                If Totali(Chiave).Ricavo > 0 Then
                                     rw.Item("Ricavo_" & I.ToString.Trim) = Totali(Chiave).Ricavo
                                     If Not lstOrariVisualizzare.Contains(I) Then lstOrariVisualizzare.Add(I)
                                     If rw.Item("@Totale2") Is DBNull.Value Then
@@ -1084,7 +1084,7 @@ Public Class TotaliDipendente
                                 Else
                                     rw.Item("Costo_" & I.ToString.Trim) = DBNull.Value
                                 End If
-                                If TotaliCommessa(Orario_Codice(I).ToString).Ricavo > 0 Then
+                                If TotaliCommessa(Chiave).Ricavo > 0 Then
                                     rw.Item("Ricavo_" & I.ToString.Trim) = TotaliCommessa(Chiave).Ricavo
                                     If Not lstOrariVisualizzare.Contains(I) Then lstOrariVisualizzare.Add(I)
                                     If rw.Item("@Totale2") Is DBNull.Value Then
