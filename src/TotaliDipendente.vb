@@ -276,9 +276,9 @@ Public Class TotaliDipendente
     Private Sub Form_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles Me.KeyPress
         'Su qualunque oggetto venga premuto il tasto INVIO si va al successivo oggetto. 
         'Inoltre su qualunque oggetto si intercetti il tasto INVIO il Bip viene disattivato
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ControlChars.Cr Then
             'invia il tasto TAB
-            SendKeys.Send(Chr(9))
+            SendKeys.Send(ControlChars.Tab)
         End If
     End Sub
 
