@@ -393,23 +393,23 @@ Public Class TotaliGiornalieri
         gridStatistiche.Columns.Add(gridStatistiche_colDipendente_Descrizione)
         ' In job mode the categories are the schedule types when the split box is checked.
         ' Otherwise there is one placeholder with code -1, which yields a single column per day.
-        Dim myList As List(Of OrarioConfigurazioneClass)
+        Dim lstOrari As List(Of OrarioConfigurazioneClass)
         If TipoStampa = "COMMESSE" Then
 
-            myList = New List(Of OrarioConfigurazioneClass)
+            lstOrari = New List(Of OrarioConfigurazioneClass)
             If chkSuddividiPerTipoOrarioCommessa.Checked Then
-                myList = GestioneOrariConfigurazione.Load("", False, False, False, False)
+                lstOrari = GestioneOrariConfigurazione.Load("", False, False, False, False)
                 ' The doubled caption height leaves room for the two-line caption of day plus
                 ' abbreviated schedule.
                 gridStatistiche.Splits(0).ColumnCaptionHeight = MyObjDefinition.HeightStd.GridCaption * 2
                 gridStatistiche.Splits(0).CaptionHeight = MyObjDefinition.HeightStd.GridCaption * 2
             Else
-                myList.Add(New OrarioConfigurazioneClass With {.Codice = -1})
+                lstOrari.Add(New OrarioConfigurazioneClass With {.Codice = -1})
                 gridStatistiche.Splits(0).ColumnCaptionHeight = MyObjDefinition.HeightStd.GridCaption
                 gridStatistiche.Splits(0).CaptionHeight = MyObjDefinition.HeightStd.GridCaption
             End If
             ' Only listed codes are recorded, so with the split off the map gains just -1.
-            For Each orario As OrarioConfigurazioneClass In myList
+            For Each orario As OrarioConfigurazioneClass In lstOrari
                 If Not Orari_Colore.ContainsKey(orario.Codice) Then Orari_Colore.Add(orario.Codice, $"{orario.ColoreTesto}|{orario.ColoreSfondo}")
             Next
             dtStatistiche.Dispose()
@@ -427,12 +427,12 @@ Public Class TotaliGiornalieri
                 .Columns.Add("DipendenteCodice", Type.GetType("System.Int32"))
                 .Columns.Add("DipendenteDescrizione", Type.GetType("System.String"))
                 For numeroGiorno = 1 To 31
-                    For Each orario In myList
+                    For Each orario In lstOrari
                         ' Day 5 with schedule code 3 gives "G-5-3". With the placeholder it gives
                         ' "G-5--1", which is exactly what btnVisualizza_Click builds from "G-5-"
                         ' plus "-1".
                         Dim key = $"G-{numeroGiorno}-{orario.Codice}"
-                        .Columns.Add($"{key}", Type.GetType("System.Double"))
+                        .Columns.Add(key, Type.GetType("System.Double"))
                         Dim MyColumnGrid = New MyDataGridNumericColumn
                         With MyColumnGrid
                             .Caption = numeroGiorno.ToString()
@@ -469,13 +469,13 @@ Public Class TotaliGiornalieri
             ' Schedule mode mirrors the branch above with the roles swapped. Jobs become the split
             ' categories, captions keep ten characters instead of three, and the header is four
             ' caption heights tall. No Orari_Colore entries are made here.
-            Dim myList2 = New List(Of CommessaClass)
+            Dim lstCommesse = New List(Of CommessaClass)
             If chkSuddividiPerTipoOrarioCommessa.Checked Then
-                myList2 = GestioneCommesse.Load("", True, False, System.DateTime.MinValue, False)
+                lstCommesse = GestioneCommesse.Load("", True, False, System.DateTime.MinValue, False)
                 gridStatistiche.Splits(0).ColumnCaptionHeight = MyObjDefinition.HeightStd.GridCaption * 4
                 gridStatistiche.Splits(0).CaptionHeight = MyObjDefinition.HeightStd.GridCaption * 4
             Else
-                myList2.Add(New CommessaClass With {.Codice = -1})
+                lstCommesse.Add(New CommessaClass With {.Codice = -1})
                 gridStatistiche.Splits(0).ColumnCaptionHeight = MyObjDefinition.HeightStd.GridCaption
                 gridStatistiche.Splits(0).CaptionHeight = MyObjDefinition.HeightStd.GridCaption
             End If
@@ -491,10 +491,10 @@ Public Class TotaliGiornalieri
                 .Columns.Add("DipendenteCodice", Type.GetType("System.Int32"))
                 .Columns.Add("DipendenteDescrizione", Type.GetType("System.String"))
                 For numeroGiorno = 1 To 31
-                    For Each commessa As CommessaClass In myList2
+                    For Each commessa As CommessaClass In lstCommesse
 
                         Dim key = $"G-{numeroGiorno}-{commessa.Codice}"
-                        .Columns.Add($"{key}", Type.GetType("System.Double"))
+                        .Columns.Add(key, Type.GetType("System.Double"))
                         Dim MyColumnGrid = New MyDataGridNumericColumn
                         With MyColumnGrid
                             .Caption = numeroGiorno.ToString()
